@@ -145,9 +145,11 @@ Partial Public Class IPDeskBox
     End Sub
 
     Private Sub Start_IEhelp()
+        Call BtnLink_Click(Me, System.EventArgs.Empty)
     End Sub
 
     Private Sub ON_TrmIP()
+        Me.TrmIP.Enabled = True
     End Sub
 
     Private Sub BtnLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnLink.Click
