@@ -40,6 +40,7 @@ Public Class IPDeskBoxTests
         Dim watch = Stopwatch.StartNew()
         Do While watch.ElapsedMilliseconds < milliseconds
             Application.DoEvents()
+            Threading.Thread.Sleep(10)
         Loop
     End Sub
 
@@ -55,9 +56,10 @@ Public Class IPDeskBoxTests
     Private Shared Function TimesLinkOpened(ByVal action As Action) As Integer
         Dim dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Dim marker = Path.Combine(dir, "opened")
-        Directory.CreateDirectory(Path.Combine(dir, "https:"))
-        File.WriteAllText(Path.Combine(dir, "https:/www.sylator.com"), "#!/bin/sh" & vbLf & "echo >> '" & marker & "'" & vbLf)
-        Run("chmod", "+x " & Path.Combine(dir, "https:/www.sylator.com"))
+        Dim script = Path.Combine(dir, "https:/www.sylator.com")
+        Directory.CreateDirectory(Path.GetDirectoryName(script))
+        File.WriteAllText(script, "#!/bin/sh" & vbLf & "echo >> '" & marker & "'" & vbLf)
+        Run("chmod", "+x " & script)
         Dim before = Environment.CurrentDirectory
         Environment.CurrentDirectory = dir
         Try
