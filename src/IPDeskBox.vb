@@ -16,7 +16,7 @@ Partial Public Class IPDeskBox
     Dim mm_x As Short
     Dim mm_y As Short
 
-    Public Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Public Sub IPDeskBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim xx As Integer
         Dim yy As Integer
