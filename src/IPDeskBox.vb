@@ -18,42 +18,42 @@ Partial Public Class IPDeskBox
 
     Public Sub IPDeskBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Dim xx As Integer
-        Dim yy As Integer
+        Dim rowHeight As Integer
+        Dim row As Integer
         Dim ipmark As Integer
-        Dim dd As System.Net.IPAddress()
-        Dim iip As System.Net.IPAddress
+        Dim addresses As System.Net.IPAddress()
+        Dim address As System.Net.IPAddress
         Me.Width = 95
-        xx = 21
+        rowHeight = 21
 
-        dd = Dns.GetHostAddresses(String.Empty)
-        For yy = 0 To 14 Step 1
-            FLASH(yy) = New System.Windows.Forms.TextBox
+        addresses = Dns.GetHostAddresses(String.Empty)
+        For row = 0 To 14 Step 1
+            FLASH(row) = New System.Windows.Forms.TextBox
             ' Rows start at y=21, so box 0 sits below the 22-pixel-high Move/Link buttons at y=0.
-            FLASH(yy).Location = New System.Drawing.Point(2, (yy + 1) * 21)
-            FLASH(yy).Size = New System.Drawing.Size(90, 200)
-            FLASH(yy).Visible = False
-            FLASH(yy).Text = String.Empty
-            FLASH(yy).TextAlign = HorizontalAlignment.Center
-            FLASH(yy).ReadOnly = True
-            Me.Controls.Add(FLASH(yy))
-            FLASH(yy).Enabled = True
-            FLASH(yy).ForeColor = Color.Black
-            FLASH(yy).BackColor = Color.LightGray
-            FLASH(yy).TabStop = False
-            AddHandler FLASH(yy).MouseHover, AddressOf Me.ON_TrmLink
-            AddHandler FLASH(yy).MouseLeave, AddressOf Me.ON_TrmIP
-            AddHandler FLASH(yy).MouseClick, AddressOf Me.Start_IEhelp
+            FLASH(row).Location = New System.Drawing.Point(2, (row + 1) * 21)
+            FLASH(row).Size = New System.Drawing.Size(90, 200)
+            FLASH(row).Visible = False
+            FLASH(row).Text = String.Empty
+            FLASH(row).TextAlign = HorizontalAlignment.Center
+            FLASH(row).ReadOnly = True
+            Me.Controls.Add(FLASH(row))
+            FLASH(row).Enabled = True
+            FLASH(row).ForeColor = Color.Black
+            FLASH(row).BackColor = Color.LightGray
+            FLASH(row).TabStop = False
+            AddHandler FLASH(row).MouseHover, AddressOf Me.ON_TrmLink
+            AddHandler FLASH(row).MouseLeave, AddressOf Me.ON_TrmIP
+            AddHandler FLASH(row).MouseClick, AddressOf Me.Start_IEhelp
         Next
 
 
-        For Each iip In dd
+        For Each address In addresses
             ' Hides addresses whose text contains "::", loopback, link-local, anything starting
             ' "192." and anything containing "172."; the rest fill boxes from index 0 in DNS
             ' order.
-            If iip.ToString.Contains("::") Or iip.ToString.StartsWith("127.0.0.1") Or iip.ToString.StartsWith("169.254") Or iip.ToString.StartsWith("192.") Or iip.ToString = String.Empty Or iip.ToString.Contains("172.") Then
+            If address.ToString.Contains("::") Or address.ToString.StartsWith("127.0.0.1") Or address.ToString.StartsWith("169.254") Or address.ToString.StartsWith("192.") Or address.ToString = String.Empty Or address.ToString.Contains("172.") Then
             Else
-                FLASH(ipmark).Text = iip.ToString
+                FLASH(ipmark).Text = address.ToString
                 FLASH(ipmark).Visible = True
                 ipmark = ipmark + 1
             End If
@@ -61,7 +61,7 @@ Partial Public Class IPDeskBox
 
         ' One 21-pixel row per shown address plus the button row: three addresses give 3*21+21 =
         ' 84.
-        Me.Height = (ipmark * xx) + xx
+        Me.Height = (ipmark * rowHeight) + rowHeight
         Me.Location = New System.Drawing.Point(Screen.PrimaryScreen.WorkingArea.Width - Me.Width, 1)
         ' The refresh timer starts only after all fifteen boxes exist, because each tick touches
         ' indices 0 to 14.
@@ -70,9 +70,9 @@ Partial Public Class IPDeskBox
 
     Private Sub TrmIP_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrmIP.Tick
         Dim LcIP As Integer
-        Dim dd As System.Net.IPAddress()
-        Dim iip As System.Net.IPAddress
-        dd = Dns.GetHostAddresses(String.Empty)
+        Dim addresses As System.Net.IPAddress()
+        Dim address As System.Net.IPAddress
+        addresses = Dns.GetHostAddresses(String.Empty)
         ' Clears every box first, so an address that disappeared since the last tick does not
         ' linger.
         For LcIP = 0 To 14 Step 1
@@ -81,18 +81,18 @@ Partial Public Class IPDeskBox
 
         LcIP = 0
 
-        For Each iip In dd
-            If iip.ToString.Contains("::") Or iip.ToString.StartsWith("127.0.0.1") Or iip.ToString.StartsWith("169.254") Or iip.ToString.StartsWith("192.") Or iip.ToString = String.Empty Or iip.ToString.Contains("172.") Then
+        For Each address In addresses
+            If address.ToString.Contains("::") Or address.ToString.StartsWith("127.0.0.1") Or address.ToString.StartsWith("169.254") Or address.ToString.StartsWith("192.") Or address.ToString = String.Empty Or address.ToString.Contains("172.") Then
             Else
-                FLASH(LcIP).Text = iip.ToString
+                FLASH(LcIP).Text = address.ToString
                 FLASH(LcIP).Visible = True
                 LcIP = LcIP + 1
             End If
         Next
 
         ' Boxes not refilled this tick are hidden, so the strip shrinks with the height below.
-        For ex As Integer = LcIP To 14 Step 1
-            FLASH(ex).Visible = False
+        For row As Integer = LcIP To 14 Step 1
+            FLASH(row).Visible = False
         Next
 
         Me.Height = (LcIP * 21) + 21
