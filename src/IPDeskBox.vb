@@ -30,7 +30,7 @@ Partial Public Class IPDeskBox
         For row = 0 To 14 Step 1
             FLASH(row) = New System.Windows.Forms.TextBox
             ' Rows start at y=21, so box 0 sits below the 22-pixel-high Move/Link buttons at y=0.
-            FLASH(row).Location = New System.Drawing.Point(2, (row + 1) * 21)
+            FLASH(row).Location = New System.Drawing.Point(2, (row + 1) * rowHeight)
             FLASH(row).Size = New System.Drawing.Size(90, 200)
             FLASH(row).Visible = False
             FLASH(row).Text = String.Empty
