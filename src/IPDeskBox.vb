@@ -128,13 +128,11 @@ Partial Public Class IPDeskBox
     Private Sub BtnMove_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles BtnMove.MouseMove
         Dim po As System.Drawing.Point
         If Flag_Click_Form Then
-            po = New System.Drawing.Point
             ' The grab offset stays under the cursor: grabbed at x=10, now at x=15, the form moves
             ' 5 pixels right.
             po.X = Me.Location.X + (e.X - mm_x)
             po.Y = Me.Location.Y + (e.Y - mm_y)
             Me.Location = po
-            po = New System.Drawing.Point
         End If
     End Sub
 
